@@ -104,7 +104,7 @@ Imports System.Xml.Serialization
     <ScriptIgnore()> Default Public ReadOnly Property Seats(row As Integer, column As Integer) As Seat
         Get
             ' The row index selects from Rows first, then the column is looked up within that row.
-            Return m_Rows(row)(column)
+            Return m_Rows(row).Seats(column)
         End Get
     End Property
 
@@ -157,6 +157,22 @@ Imports System.Xml.Serialization
     Private Sub OnSeatChanged(ByVal sender As Object, ByVal e As PropertyChangedEventArgs)
         ' the seat/s in this area has/have changed, so fire an event
         RaiseEvent PropertyChanged(sender, New PropertyChangedEventArgs("Seat"))
+    End Sub
+
+    Public Sub AddSeat(ByVal row As Integer, ByVal column As Integer, ByVal seat As Seat)
+        m_Rows(row)._Seats(column) = seat
+        seat._Area = Me
+        seat._RowIndex = row
+        seat._ColumnIndex = column
+        AddHandler seat.PropertyChanged, AddressOf OnSeatChanged
+    End Sub
+
+    Public Sub RemoveSeat(ByVal seat As Seat)
+        m_Rows(seat.RowIndex)._Seats(seat.ColumnIndex) = Nothing
+        RemoveHandler seat.PropertyChanged, AddressOf OnSeatChanged
+        seat._Area = Nothing
+        seat._RowIndex = -1
+        seat._ColumnIndex = -1
     End Sub
 
     <ScriptIgnore()> Public Property AreaCategory As AreaCategory

@@ -220,62 +220,88 @@ Public Class AreaCategoryCollection
     End Sub
 
     Public Sub Clear() Implements System.Collections.Generic.ICollection(Of AreaCategory).Clear
-
+        OnCollectionChanging(New CollectionChangeEventArgs(CollectionChangeAction.Refresh, Nothing))
+        m_List.Clear()
+        OnCollectionChanged(New CollectionChangeEventArgs(CollectionChangeAction.Refresh, Nothing))
     End Sub
 
     Public Function Contains(item As AreaCategory) As Boolean Implements System.Collections.Generic.ICollection(Of AreaCategory).Contains
-
+        Return m_List.Contains(item)
     End Function
 
     Public Sub CopyTo(array() As AreaCategory, arrayIndex As Integer) Implements System.Collections.Generic.ICollection(Of AreaCategory).CopyTo
-
+        m_List.CopyTo(array, arrayIndex)
     End Sub
 
     Public Shadows ReadOnly Property Count As Integer Implements System.Collections.Generic.ICollection(Of AreaCategory).Count
         Get
-
+            Return m_List.Count
         End Get
     End Property
 
     Public Shadows ReadOnly Property IsReadOnly() As Boolean Implements System.Collections.Generic.ICollection(Of AreaCategory).IsReadOnly
         Get
-
+            Return False
         End Get
     End Property
 
     Public Shadows Function Remove(item As AreaCategory) As Boolean Implements System.Collections.Generic.ICollection(Of AreaCategory).Remove
+        Dim e As New CollectionChangeEventArgs(CollectionChangeAction.Remove, item)
 
+        OnCollectionChanging(e)
+        If m_List.Remove(item) Then
+            OnCollectionChanged(e)
+            Return True
+        Else
+            Return False
+        End If
     End Function
 
     Public Shadows Function GetEnumerator() As System.Collections.Generic.IEnumerator(Of AreaCategory) Implements System.Collections.Generic.IEnumerable(Of AreaCategory).GetEnumerator
-
+        Return m_List.GetEnumerator
     End Function
 
 
     Public Shadows Function IndexOf(item As AreaCategory) As Integer Implements System.Collections.Generic.IList(Of AreaCategory).IndexOf
-
+        Return m_List.IndexOf(item)
     End Function
 
     Public Shadows Sub Insert(index As Integer, item As AreaCategory) Implements System.Collections.Generic.IList(Of AreaCategory).Insert
+        Dim e As New CollectionChangeEventArgs(CollectionChangeAction.Add, item)
 
+        OnCollectionChanging(e)
+        m_List.Insert(index, item)
+        OnCollectionChanged(e)
     End Sub
 
     Public Shadows Default Property Item(index As Integer) As AreaCategory Implements System.Collections.Generic.IList(Of AreaCategory).Item
         Get
-
-            Return Nothing
+            Return m_List(index)
         End Get
         Set(value As AreaCategory)
+            If m_List(index) IsNot value Then
+                Dim e As New CollectionChangeEventArgs(CollectionChangeAction.Remove, m_List(index))
+                Dim x As New CollectionChangeEventArgs(CollectionChangeAction.Add, value)
 
+                OnCollectionChanging(e)
+                OnCollectionChanging(x)
+                m_List(index) = value
+                OnCollectionChanged(e)
+                OnCollectionChanged(x)
+            End If
         End Set
     End Property
 
     Public Shadows Sub RemoveAt(index As Integer) Implements System.Collections.Generic.IList(Of AreaCategory).RemoveAt
+        Dim e As New CollectionChangeEventArgs(CollectionChangeAction.Remove, m_List(index))
 
+        OnCollectionChanging(e)
+        m_List.RemoveAt(index)
+        OnCollectionChanged(e)
     End Sub
 
 
     Public Shadows Function GetEnumerator1() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
-
+        Return m_List.GetEnumerator
     End Function
 End Class

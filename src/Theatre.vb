@@ -93,6 +93,10 @@ Public Class Theatre
     End Sub
 
     Private Sub OnAreaChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs)
+        Dim objSeat As Seat = TryCast(sender, Seat)
+        If objSeat IsNot Nothing AndAlso objSeat.Status = SeatStatus.Reserved Then
+            OnSeatSelected(New SeatSelectedEventArgs(objSeat))
+        End If
     End Sub
 
     Private Sub BindAreaToAreaCategory(Area As Area)
