@@ -159,6 +159,9 @@ Imports System.Xml.Serialization
         RaiseEvent PropertyChanged(sender, New PropertyChangedEventArgs("Seat"))
     End Sub
 
+    ''' <summary>
+    ''' Puts the seat at the given row and column, and re-raises its changes through OnSeatChanged.
+    ''' </summary>
     Public Sub AddSeat(ByVal row As Integer, ByVal column As Integer, ByVal seat As Seat)
         m_Rows(row)._Seats(column) = seat
         seat._Area = Me
@@ -167,6 +170,9 @@ Imports System.Xml.Serialization
         AddHandler seat.PropertyChanged, AddressOf OnSeatChanged
     End Sub
 
+    ''' <summary>
+    ''' Takes the seat out of its slot; its area becomes Nothing and its indices -1.
+    ''' </summary>
     Public Sub RemoveSeat(ByVal seat As Seat)
         m_Rows(seat.RowIndex)._Seats(seat.ColumnIndex) = Nothing
         RemoveHandler seat.PropertyChanged, AddressOf OnSeatChanged
