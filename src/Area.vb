@@ -181,6 +181,17 @@ Imports System.Xml.Serialization
         seat._ColumnIndex = -1
     End Sub
 
+    ''' <summary>
+    ''' A seat's PropertyChanged is not serialized, so a copied area hooks its seats again.
+    ''' </summary>
+    <System.Runtime.Serialization.OnDeserialized()> Private Sub OnDeserialized(ByVal context As System.Runtime.Serialization.StreamingContext)
+        For Each objRow As Row In m_Rows
+            For Each objSeat As Seat In objRow.Seats
+                If objSeat IsNot Nothing Then AddHandler objSeat.PropertyChanged, AddressOf OnSeatChanged
+            Next
+        Next
+    End Sub
+
     <ScriptIgnore()> Public Property AreaCategory As AreaCategory
         Get
             Return m_AreaCategory

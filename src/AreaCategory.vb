@@ -9,7 +9,7 @@ Imports System.Web.Script.Serialization
 <Serializable()> Public Class AreaCategory
     Implements INotifyPropertyChanged
 
-    Public Event PropertyChanged As PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
+    <NonSerialized()> Public Event PropertyChanged As PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
 
     Private m_objTag As Object
 
@@ -131,7 +131,9 @@ Imports System.Web.Script.Serialization
             Return m_Areas
         End Get
         Set(ByVal value As AreaCollection)
+            RemoveHandler m_Areas.CollectionChanged, AddressOf OnAreasChanged
             m_Areas = value
+            AddHandler m_Areas.CollectionChanged, AddressOf OnAreasChanged
         End Set
     End Property
 

@@ -15,6 +15,7 @@ Public NotInheritable Class Row
     ''' <summary>
     ''' Occurs when the property of the row is changed.
     ''' </summary>
+    <NonSerialized()> _
     Public Event PropertyChanged(ByVal sender As Object, ByVal e As PropertyChangedEventArgs) Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
 
 #Region " Members "

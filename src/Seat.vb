@@ -16,6 +16,7 @@ Public Class Seat
     ''' <summary>
     ''' Occurs when the property of the seat is changed.
     ''' </summary>
+    <NonSerialized()> _
     Public Event PropertyChanged(ByVal sender As Object, ByVal e As PropertyChangedEventArgs) Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
 
 #Region " Members "
@@ -165,10 +166,9 @@ Public Class Seat
             Return m_SeatGroup
         End Get
         Set(ByVal value As SeatGroup)
-            ' Raises the event even when the group is unchanged, and uses the name "SeatGroup"
-            ' rather than "Group".
+            ' Raises the event even when the group is unchanged.
             m_SeatGroup = value
-            OnPropertyChanged("SeatGroup")
+            OnPropertyChanged("Group")
         End Set
     End Property
 

@@ -58,7 +58,7 @@ Public Class Theatre
 
 #Region " Events "
 
-    Public Event SeatSelected As EventHandler(Of SeatSelectedEventArgs)
+    <NonSerialized()> Public Event SeatSelected As EventHandler(Of SeatSelectedEventArgs)
 
     Protected Overridable Sub OnSeatSelected(ByVal e As SeatSelectedEventArgs)
         RaiseEvent SeatSelected(Me, e)

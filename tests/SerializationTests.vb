@@ -35,6 +35,11 @@ Public Class SerializationTests
         area.AddSeat(0, 1, New Seat())
         theatre.Areas.Add(area)
         area(0, 0).Status = SeatStatus.Reserved
+        Dim seen As New List(Of String)
+        AddHandler area(0, 1).PropertyChanged, Sub(sender, e) seen.Add(e.PropertyName)
+        AddHandler area.Rows(0).PropertyChanged, Sub(sender, e) seen.Add(e.PropertyName)
+        AddHandler theatre.AreaCategories("STD").PropertyChanged, Sub(sender, e) seen.Add(e.PropertyName)
+        AddHandler theatre.SeatSelected, Sub(sender, e) seen.Add("SeatSelected")
 
         Dim formatter As New BinaryFormatter()
         Dim stream As New MemoryStream()

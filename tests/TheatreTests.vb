@@ -50,6 +50,14 @@ Public Class TheatreTests
         Assert.Equal({seats(2)}, category.SelectedSeats)
         Assert.Equal(2, category.SeatsNotAllocatedCount)
         Assert.Equal(3, raised)
+
+        Dim balcony As New Area()
+        Dim later As New Seat()
+        balcony.AddSeat(0, 0, later)
+        category.Areas = New AreaCollection()
+        category.Areas.Add(balcony)
+        later.Status = SeatStatus.Reserved
+        Assert.Equal({seats(2), later}, category.SelectedSeats)
     End Sub
 
     <Fact>
