@@ -129,7 +129,6 @@ Imports System.Xml.Serialization
             ' remove any unnecessary rows (i.e. if we're reducing
             ' the number of rows)
             While m_Rows.Count > rows
-                objRow = m_Rows(m_Rows.Count - 1)
                 m_Rows.RemoveAt(m_Rows.Count - 1)
             End While
 

@@ -31,7 +31,7 @@ Public Class SeatGroup
     Public ReadOnly Property Seat(ByVal Index As Integer) As Seat
         Get
             ' Throws ArgumentOutOfRangeException outside 0 to SeatCount - 1.
-            Return CType(m_lstSeats(Index), Seat)
+            Return m_lstSeats(Index)
         End Get
     End Property
 
