@@ -389,14 +389,14 @@ End Class
             If m_List(index) IsNot value Then
                 Dim objOld As Area = Me(index)
 
-                Dim e As New CollectionChangeEventArgs(CollectionChangeAction.Remove, objOld)
-                Dim x As New CollectionChangeEventArgs(CollectionChangeAction.Add, value)
+                Dim eRemove As New CollectionChangeEventArgs(CollectionChangeAction.Remove, objOld)
+                Dim eAdd As New CollectionChangeEventArgs(CollectionChangeAction.Add, value)
 
-                OnCollectionChanging(e)
-                OnCollectionChanging(x)
+                OnCollectionChanging(eRemove)
+                OnCollectionChanging(eAdd)
                 m_List(index) = value
-                OnCollectionChanged(e)
-                OnCollectionChanged(x)
+                OnCollectionChanged(eRemove)
+                OnCollectionChanged(eAdd)
             End If
         End Set
     End Property

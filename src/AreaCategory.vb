@@ -282,14 +282,14 @@ Public Class AreaCategoryCollection
         End Get
         Set(value As AreaCategory)
             If m_List(index) IsNot value Then
-                Dim e As New CollectionChangeEventArgs(CollectionChangeAction.Remove, m_List(index))
-                Dim x As New CollectionChangeEventArgs(CollectionChangeAction.Add, value)
+                Dim eRemove As New CollectionChangeEventArgs(CollectionChangeAction.Remove, m_List(index))
+                Dim eAdd As New CollectionChangeEventArgs(CollectionChangeAction.Add, value)
 
-                OnCollectionChanging(e)
-                OnCollectionChanging(x)
+                OnCollectionChanging(eRemove)
+                OnCollectionChanging(eAdd)
                 m_List(index) = value
-                OnCollectionChanged(e)
-                OnCollectionChanged(x)
+                OnCollectionChanged(eRemove)
+                OnCollectionChanged(eAdd)
             End If
         End Set
     End Property
